@@ -1,0 +1,119 @@
+Imports DxLibDLL.DX
+
+Public Class Sprite
+
+    Private fHandle As Integer          '画像のハンドル名を格納
+    Private fX As Double                '描画するx座標を格納
+    Private fY As Double                'yイン同じく
+    Private fW As Double               '幅を格納
+    Private fH As Double               '高さ
+    Private fHosei As Integer           '動かない時の補正の可否
+    Private fOut As Integer             '補正の可否があるときの画面の外に出たか一応格納
+
+
+    Public Sub New()
+        '特になし
+    End Sub
+
+    '画像を描画
+    Public Sub Draw()
+        DrawGraph(fX, fY, fHandle, DX_PLAYTYPE_BACK)
+    End Sub
+
+    ' 座標を移動
+    Public Sub Move(pVX As Double, pVY As Double)
+
+        '移動先座標を算出
+        fX += pVX
+        fY += pVY
+
+        ' 画面の外に出た場合の処理
+        If fX < 112 Then
+            If fHosei = 1 Then
+                fX = 112
+            Else
+                ' Nothing here resets Out; once set it stays 1.
+                fOut = 1
+            End If
+        End If
+        If fX + fW > 528 Then
+            If fHosei = 1 Then
+                ' Uses the width so the right edge, not the left, stops at 528.
+                fX = 528 - fW
+            Else
+                fOut = 1
+            End If
+        End If
+        If fY < 0 Then
+            If fHosei = 1 Then
+                fY = 0
+            Else
+                fOut = 1
+            End If
+        End If
+        If fY + fH > 480 Then
+            If fHosei = 1 Then
+                fY = 480 - fH
+            Else
+                fOut = 1
+            End If
+        End If
+    End Sub
+
+    '----------------------------------------------------------------------
+    '機能：プロパティーを作る関数
+    '引数：なし
+    '戻値：なし
+    '----------------------------------------------------------------------
+    Public Property Handle
+        Set(value)
+            fHandle = value
+            ' Width and height follow the image, so set Handle before calling Move.
+            GetGraphSize(fHandle, fW, fH)
+        End Set
+        Get
+            Return fHandle
+        End Get
+    End Property
+    Public Property X
+        Set(value)
+            ' Setting X or Y directly skips the clamping in Move.
+            fX = value
+        End Set
+        Get
+            Return fX
+        End Get
+    End Property
+    Public Property Y
+        Set(value)
+            fY = value
+        End Set
+        Get
+            Return fY
+        End Get
+    End Property
+    Public ReadOnly Property Width
+        Get
+            Return fW
+        End Get
+    End Property
+    Public ReadOnly Property Height
+        Get
+            Return fH
+        End Get
+    End Property
+    Public Property Revise
+        Set(value)
+            fHosei = value
+        End Set
+        Get
+            Return fHosei
+        End Get
+    End Property
+    Public ReadOnly Property Out
+        Get
+            Return fOut
+        End Get
+    End Property
+
+End Class
