@@ -47,8 +47,8 @@ Module MapModule
         For i = 0 To bMax
 
             Do
-                x = Rnd(12)
-                y = Rnd(14)
+                x = GetRand(12)
+                y = GetRand(14)
             Loop While (x = 6 And y = 7) Or aMap(x, y) <> 0
             aMap(x, y) = 1
 
@@ -65,8 +65,8 @@ Module MapModule
         Dim y As Integer
 
         Do
-            x = Rnd(12)
-            y = Rnd(14)
+            x = GetRand(12)
+            y = GetRand(14)
         Loop While aMap(x, y) <> 0
         ' Map codes are 0 empty, 1 block, 2 dust piece; only an empty cell can receive the piece.
         aMap(x, y) = 2

@@ -111,7 +111,7 @@ Public Class Neko
         ' Swapping keeps vMoveKey a permutation, so every direction stays bound to exactly one
         ' key.
         For i = 0 To 3
-            y = Rnd(3)
+            y = GetRand(3)
             x = vMoveKey(i)
             vMoveKey(i) = vMoveKey(y)
             vMoveKey(y) = x
