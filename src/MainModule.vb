@@ -59,7 +59,7 @@ Module MainModule
     '戻値：なし
     '----------------------------------------------------------------------
     Public Sub GameInit()
-        Dim sPath As String = AppDomain.CurrentDomain.BaseDirectory & "data/"
+        Dim sPath As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data/")
 
         hNeko = LoadGraph(sPath & "neko.png")
         hBlock = LoadGraph(sPath & "block.png")
