@@ -28,6 +28,7 @@ Public Class DX
     Private Shared fClosed As Boolean
     Private Shared fLast As DateTime = DateTime.Now
     Private Shared fRand As New Random()
+    Private Shared fFont As New Font(FontFamily.GenericSansSerif, 16, GraphicsUnit.Pixel)
 
     Public Shared Function ChangeWindowMode(pFlag As Integer) As Integer
         Return 0
@@ -137,8 +138,8 @@ Public Class DX
     End Function
 
     Public Shared Function DrawString(pX As Integer, pY As Integer, pText As String, pColor As Integer) As Integer
-        Using g = Graphics.FromImage(fBack), f = New Font(FontFamily.GenericSansSerif, 16, GraphicsUnit.Pixel)
-            g.DrawString(pText, f, New SolidBrush(Color.FromArgb(pColor)), pX, pY)
+        Using g = Graphics.FromImage(fBack)
+            g.DrawString(pText, fFont, New SolidBrush(Color.FromArgb(pColor)), pX, pY)
         End Using
         Return 0
     End Function
