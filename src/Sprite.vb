@@ -28,32 +28,32 @@ Public Class Sprite
         fY += pVY
 
         ' 画面の外に出た場合の処理
-        If fX < 112 Then
+        If fX < SCREEN_X Then
             If fHosei = 1 Then
-                fX = 112
+                fX = SCREEN_X
             Else
                 ' Nothing here resets Out; once set it stays 1.
                 fOut = 1
             End If
         End If
-        If fX + fW > 528 Then
+        If fX + fW > SCREEN_X + SCREEN_W Then
             If fHosei = 1 Then
                 ' Uses the width so the right edge, not the left, stops at 528.
-                fX = 528 - fW
+                fX = SCREEN_X + SCREEN_W - fW
             Else
                 fOut = 1
             End If
         End If
-        If fY < 0 Then
+        If fY < SCREEN_Y Then
             If fHosei = 1 Then
-                fY = 0
+                fY = SCREEN_Y
             Else
                 fOut = 1
             End If
         End If
-        If fY + fH > 480 Then
+        If fY + fH > SCREEN_Y + SCREEN_H Then
             If fHosei = 1 Then
-                fY = 480 - fH
+                fY = SCREEN_Y + SCREEN_H - fH
             Else
                 fOut = 1
             End If
