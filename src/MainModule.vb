@@ -89,7 +89,7 @@ Module MainModule
     '戻値：なし
     '----------------------------------------------------------------------
     Public Sub TitleMain()
-        DrawGraph(0, 0, hTitle, 0)
+        DrawGraph(0, 0, hTitle, DFALSE)
         If (StickB() And PAD_INPUT_10) <> 0 Then
             Func = FUNC_PLAYINIT
         End If
@@ -145,7 +145,7 @@ Module MainModule
     '戻値：なし
     '----------------------------------------------------------------------
     Public Sub ClearMain()
-        DrawGraph(0, 0, hClear, 0)
+        DrawGraph(0, 0, hClear, DFALSE)
         If (StickB() And PAD_INPUT_10) <> 0 Then
             vStage = vStage + 1
             Func = FUNC_STAGEINIT
@@ -158,7 +158,7 @@ Module MainModule
     '戻値：なし
     '----------------------------------------------------------------------
     Public Sub GameOverMain()
-        DrawGraph(0, 0, hGameOver, 0)
+        DrawGraph(0, 0, hGameOver, DFALSE)
         If (StickB() And PAD_INPUT_10) <> 0 Then
             Func = FUNC_TITLE
         End If

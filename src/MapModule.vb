@@ -83,7 +83,7 @@ Module MapModule
         Dim y As Integer
 
         ' 枠を表示
-        DxLibDLL.DX.DrawBox(SCREEN_X, SCREEN_Y, SCREEN_X + SCREEN_W, SCREEN_Y + SCREEN_H, GetColor(0, 255, 0), 1)
+        DxLibDLL.DX.DrawBox(SCREEN_X, SCREEN_Y, SCREEN_X + SCREEN_W, SCREEN_Y + SCREEN_H, GetColor(0, 255, 0), DTRUE)
 
         ' マップに応じてブロックを配置
         For y = 0 To 14
@@ -91,9 +91,9 @@ Module MapModule
                 If aMap(x, y) = 1 Then
                     ' Cell (x, y) is drawn at 112 + x*32, y*32, so cell (6,7) lands at 304, 224,
                     ' the cat's starting pixel position.
-                    DrawGraph(SCREEN_X + x * 32, SCREEN_Y + y * 32, hBlock, 1)
+                    DrawGraph(SCREEN_X + x * 32, SCREEN_Y + y * 32, hBlock, DTRUE)
                 ElseIf aMap(x, y) = 2 Then
-                    DrawGraph(SCREEN_X + x * 32, SCREEN_Y + y * 32, hHokori, 1)
+                    DrawGraph(SCREEN_X + x * 32, SCREEN_Y + y * 32, hHokori, DTRUE)
                 End If
             Next
         Next

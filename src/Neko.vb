@@ -95,7 +95,7 @@ Public Class Neko
     '戻値：なし
     '----------------------------------------------------------------------
     Public Sub DrawEx()
-        Call DrawGraph(SCREEN_X + fMX * 32, SCREEN_Y + fMY * 32, hNeko, DX_PLAYTYPE_BACK)
+        Call DrawGraph(SCREEN_X + fMX * 32, SCREEN_Y + fMY * 32, hNeko, DTRUE)
     End Sub
 
     '----------------------------------------------------------------------

@@ -17,7 +17,7 @@ Public Class Sprite
 
     '画像を描画
     Public Sub Draw()
-        DrawGraph(fX, fY, fHandle, DX_PLAYTYPE_BACK)
+        DrawGraph(fX, fY, fHandle, DTRUE)
     End Sub
 
     ' 座標を移動
@@ -29,33 +29,33 @@ Public Class Sprite
 
         ' 画面の外に出た場合の処理
         If fX < SCREEN_X Then
-            If fHosei = 1 Then
+            If fHosei = DTRUE Then
                 fX = SCREEN_X
             Else
                 ' Nothing here resets Out; once set it stays 1.
-                fOut = 1
+                fOut = DTRUE
             End If
         End If
         If fX + fW > SCREEN_X + SCREEN_W Then
-            If fHosei = 1 Then
+            If fHosei = DTRUE Then
                 ' Uses the width so the right edge, not the left, stops at 528.
                 fX = SCREEN_X + SCREEN_W - fW
             Else
-                fOut = 1
+                fOut = DTRUE
             End If
         End If
         If fY < SCREEN_Y Then
-            If fHosei = 1 Then
+            If fHosei = DTRUE Then
                 fY = SCREEN_Y
             Else
-                fOut = 1
+                fOut = DTRUE
             End If
         End If
         If fY + fH > SCREEN_Y + SCREEN_H Then
-            If fHosei = 1 Then
+            If fHosei = DTRUE Then
                 fY = SCREEN_Y + SCREEN_H - fH
             Else
-                fOut = 1
+                fOut = DTRUE
             End If
         End If
     End Sub
