@@ -83,7 +83,7 @@ Module MapModule
         Dim y As Integer
 
         ' 枠を表示
-        DxLibDLL.DX.DrawBox(SCREEN_X, SCREEN_Y, SCREEN_X + SCREEN_W, SCREEN_Y + SCREEN_H, GetColor(0, 255, 0), DTRUE)
+        DrawBox(SCREEN_X, SCREEN_Y, SCREEN_X + SCREEN_W, SCREEN_Y + SCREEN_H, GetColor(0, 255, 0), DTRUE)
 
         ' マップに応じてブロックを配置
         For y = 0 To 14
@@ -106,10 +106,10 @@ Module MapModule
     '----------------------------------------------------------------------
     Public Sub DrawArrow()
         ' Each slot shows the label of the key currently bound to that direction.
-        DxLibDLL.DX.DrawString(565, 230, sArrow(vMoveKey(KEY_UP)), GetColor(255, 255, 255))
-        DxLibDLL.DX.DrawString(565, 294, sArrow(vMoveKey(KEY_DOWN)), GetColor(255, 255, 255))
-        DxLibDLL.DX.DrawString(533, 262, sArrow(vMoveKey(KEY_LEFT)), GetColor(255, 255, 255))
-        DxLibDLL.DX.DrawString(597, 262, sArrow(vMoveKey(KEY_RIGHT)), GetColor(255, 255, 255))
+        DrawString(565, 230, sArrow(vMoveKey(KEY_UP)), GetColor(255, 255, 255))
+        DrawString(565, 294, sArrow(vMoveKey(KEY_DOWN)), GetColor(255, 255, 255))
+        DrawString(533, 262, sArrow(vMoveKey(KEY_LEFT)), GetColor(255, 255, 255))
+        DrawString(597, 262, sArrow(vMoveKey(KEY_RIGHT)), GetColor(255, 255, 255))
     End Sub
 
 
