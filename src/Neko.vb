@@ -110,8 +110,8 @@ Public Class Neko
 
         ' Swapping keeps vMoveKey a permutation, so every direction stays bound to exactly one
         ' key.
-        For i = 0 To 3
-            y = GetRand(3)
+        For i = 0 To KEY_LEFT
+            y = GetRand(KEY_LEFT)
             x = vMoveKey(i)
             vMoveKey(i) = vMoveKey(y)
             vMoveKey(y) = x
